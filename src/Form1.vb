@@ -26,7 +26,7 @@ Public Class Form1
         ' on the next tick.
         Timer1.Interval = 500
         Timer1.Enabled = True
-        AxWinsock1.RemoteHost = "10.0.0.103"
+        AxWinsock1.RemoteHost = My.Settings.RemoteHost
         ' 502 is the standard Modbus TCP port.
         AxWinsock1.RemotePort = 502
         AxWinsock1.Protocol = ProtocolConstants.sckTCPProtocol

@@ -39,5 +39,22 @@ Namespace My
                 Return defaultInstance
             End Get
         End Property
+
+        <Global.System.Configuration.ApplicationScopedSettingAttribute(), _
+         Global.System.Configuration.DefaultSettingValueAttribute("10.0.0.103")> _
+        Public ReadOnly Property RemoteHost() As String
+            Get
+                Return CType(Me("RemoteHost"), String)
+            End Get
+        End Property
     End Class
+
+    <Global.Microsoft.VisualBasic.HideModuleNameAttribute()> _
+    Friend Module MySettingsProperty
+        Friend ReadOnly Property Settings() As Global.WindowsApplication1.My.MySettings
+            Get
+                Return Global.WindowsApplication1.My.MySettings.Default
+            End Get
+        End Property
+    End Module
 End Namespace
