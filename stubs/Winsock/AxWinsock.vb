@@ -45,7 +45,6 @@ Namespace AxMSWinsockLib
         Private state As MSWinsockLib.StateConstants = MSWinsockLib.StateConstants.sckClosed
         Private sock As Socket
         Private pending As New IO.MemoryStream
-        Private uiContext As SynchronizationContext
 
         Public ReadOnly Property CtlState As MSWinsockLib.StateConstants
             Get
@@ -55,7 +54,6 @@ Namespace AxMSWinsockLib
 
         Public Sub Connect()
             Dim s As New Socket(AddressFamily.InterNetwork, SocketType.Stream, ProtocolType.Tcp)
-            uiContext = SynchronizationContext.Current
             sock = s
             state = MSWinsockLib.StateConstants.sckConnecting
             s.BeginConnect(RemoteHost, RemotePort, Sub(ar) Connected(s, ar), Nothing)
@@ -96,16 +94,12 @@ Namespace AxMSWinsockLib
             SyncLock pending
                 pending.Write(chunk, 0, n)
             End SyncLock
-            If uiContext Is Nothing Then
-                RaiseArrival(Nothing)
-            Else
-                uiContext.Post(AddressOf RaiseArrival, Nothing)
-            End If
+            BeginInvoke(New MethodInvoker(AddressOf RaiseArrival))
             Receive(s)
         End Sub
 
         ' One post may find the bytes of several receives, so a later post may find none.
-        Private Sub RaiseArrival(ByVal unused As Object)
+        Private Sub RaiseArrival()
             Dim total As Integer
             SyncLock pending
                 total = CInt(pending.Length)
