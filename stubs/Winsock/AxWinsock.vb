@@ -80,21 +80,20 @@ Namespace AxMSWinsockLib
         End Sub
 
         Private Sub Received(ByVal s As Socket, ByVal chunk() As Byte, ByVal ar As IAsyncResult)
-            Dim n As Integer
             Try
-                n = s.EndReceive(ar)
+                Dim n As Integer = s.EndReceive(ar)
+                If n = 0 Then
+                    SetState(s, MSWinsockLib.StateConstants.sckClosing)
+                    Return
+                End If
+                SyncLock pending
+                    pending.Write(chunk, 0, n)
+                End SyncLock
+                BeginInvoke(New MethodInvoker(AddressOf RaiseArrival))
             Catch ex As Exception
                 SetState(s, MSWinsockLib.StateConstants.sckError)
                 Return
             End Try
-            If n = 0 Then
-                SetState(s, MSWinsockLib.StateConstants.sckClosing)
-                Return
-            End If
-            SyncLock pending
-                pending.Write(chunk, 0, n)
-            End SyncLock
-            BeginInvoke(New MethodInvoker(AddressOf RaiseArrival))
             Receive(s)
         End Sub
 
@@ -133,6 +132,11 @@ Namespace AxMSWinsockLib
                 pending.SetLength(0)
             End SyncLock
             If s IsNot Nothing Then s.Close()
+        End Sub
+
+        Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+            If disposing Then Close()
+            MyBase.Dispose(disposing)
         End Sub
 
         Public Sub BeginInit() Implements ComponentModel.ISupportInitialize.BeginInit
