@@ -7,10 +7,8 @@ Public Class FormJobs
     Private form As Form1
     Private unit As Controller
 
-    ' RemoteHost is pointed at this machine before the form reads it.
     Private Sub Open()
-        Dim settings = GetType(Form1).Assembly.GetType("WindowsApplication1.My.MySettings").GetProperty("Default").GetValue(Nothing)
-        settings("RemoteHost") = "127.0.0.1"
+        ProgramRun.PointAtThisMachine()
         form = New Form1()
         form.Show()
     End Sub
@@ -205,13 +203,17 @@ End Class
 Public Class ProgramRun
     Inherits MarshalByRefObject
 
-    Public Function SavedOnExit() As Boolean
-        Dim program As Reflection.Assembly = GetType(Form1).Assembly
-        Dim settings As Configuration.ApplicationSettingsBase = program.GetType("WindowsApplication1.My.MySettings").GetProperty("Default").GetValue(Nothing)
+    ' My.Settings, with RemoteHost pointed at this machine before the form reads it.
+    Public Shared Function PointAtThisMachine() As Configuration.ApplicationSettingsBase
+        Dim settings As Configuration.ApplicationSettingsBase = GetType(Form1).Assembly.GetType("WindowsApplication1.My.MySettings").GetProperty("Default").GetValue(Nothing)
         settings("RemoteHost") = "127.0.0.1"
+        Return settings
+    End Function
+
+    Public Function SavedOnExit() As Boolean
         Dim saved As Boolean = False
-        AddHandler settings.SettingsSaving, Sub() saved = True
-        Dim app As ApplicationServices.WindowsFormsApplicationBase = program.GetType("WindowsApplication1.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
+        AddHandler PointAtThisMachine().SettingsSaving, Sub() saved = True
+        Dim app As ApplicationServices.WindowsFormsApplicationBase = GetType(Form1).Assembly.GetType("WindowsApplication1.My.MyProject").GetProperty("Application", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Static).GetValue(Nothing)
         Dim closer As New Windows.Forms.Timer With {.Interval = 500}
         AddHandler closer.Tick, Sub() Application.OpenForms(0).Close()
         closer.Start()

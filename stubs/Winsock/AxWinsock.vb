@@ -62,21 +62,16 @@ Namespace AxMSWinsockLib
         Private Sub Connected(ByVal s As Socket, ByVal ar As IAsyncResult)
             Try
                 s.EndConnect(ar)
+                SetState(s, MSWinsockLib.StateConstants.sckConnected)
+                Receive(s)
             Catch ex As Exception
                 SetState(s, MSWinsockLib.StateConstants.sckError)
-                Return
             End Try
-            SetState(s, MSWinsockLib.StateConstants.sckConnected)
-            Receive(s)
         End Sub
 
         Private Sub Receive(ByVal s As Socket)
             Dim chunk(4095) As Byte
-            Try
-                s.BeginReceive(chunk, 0, chunk.Length, SocketFlags.None, Sub(ar) Received(s, chunk, ar), Nothing)
-            Catch ex As Exception
-                SetState(s, MSWinsockLib.StateConstants.sckError)
-            End Try
+            s.BeginReceive(chunk, 0, chunk.Length, SocketFlags.None, Sub(ar) Received(s, chunk, ar), Nothing)
         End Sub
 
         Private Sub Received(ByVal s As Socket, ByVal chunk() As Byte, ByVal ar As IAsyncResult)
@@ -90,11 +85,10 @@ Namespace AxMSWinsockLib
                     pending.Write(chunk, 0, n)
                 End SyncLock
                 BeginInvoke(New MethodInvoker(AddressOf RaiseArrival))
+                Receive(s)
             Catch ex As Exception
                 SetState(s, MSWinsockLib.StateConstants.sckError)
-                Return
             End Try
-            Receive(s)
         End Sub
 
         ' One post may find the bytes of several receives, so a later post may find none.
