@@ -170,17 +170,13 @@ Public Class Form1
         Dim byte_hi As Byte
         Dim byte_lo As Byte
 
-        Dim bol_value As Boolean
         Dim word_val As Int16
-        bol_value = False
 
-        bol_value = False
         Try
             ' Convert.ToInt16 throws on non-numeric text or values outside -32768 to 32767, so bad
             ' input stops here.
             word_val = Convert.ToInt16(TextBox8.Text)
         Catch ex As Exception
-            bol_value = True
             MessageBox.Show("word value should be in the range of -32768 to +32767")
             Return
         End Try
@@ -213,14 +209,10 @@ Public Class Form1
         Dim byte_hi As Byte
         Dim byte_lo As Byte
 
-        Dim bol_value As Boolean
         Dim word_val As Int16
-        bol_value = False
-        bol_value = False
         Try
             word_val = Convert.ToInt16(Me.TextBox9.Text)
         Catch ex As Exception
-            bol_value = True
             MessageBox.Show("word value should be in the range of -32768 to +32767")
             Return
         End Try
@@ -254,24 +246,18 @@ Public Class Form1
         Dim byte_lo_lo As Byte
 
 
-        Dim bol_value As Boolean
         Dim single_val As Single
 
-        bol_value = False
-
-        bol_value = False
         Try
             ' Text that is not a number lands in the Catch and nothing is sent.
             single_val = Convert.ToSingle(Me.TextBox10.Text)
         Catch ex As Exception
-            bol_value = True
             MessageBox.Show("value should be a single floating point value")
 
             Return
         End Try
         ' A False result from the conversion stops the send with "value error".
         If (Not (vMap.Single_to_Mbus_four_Byte(single_val, byte_lo_hi, byte_lo_lo, byte_hi_hi, byte_hi_lo))) Then
-            bol_value = True
             MessageBox.Show("value error")
             Return
         End If
@@ -309,16 +295,11 @@ Public Class Form1
         Dim byte_lo_lo As Byte
 
 
-        Dim bol_value As Boolean
         Dim long_val As Int32
 
-        bol_value = False
-
-        bol_value = False
         Try
             long_val = Convert.ToInt32(Me.TextBox12.Text)
         Catch ex As Exception
-            bol_value = True
             MessageBox.Show("value should be a int32 value")
 
             Return
