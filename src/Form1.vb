@@ -13,7 +13,6 @@ Public Class Form1
     Dim timer1_step As Integer = 0
     Dim rcvbuf() As Byte
     Dim sndbuf() As Byte
-    Dim boo_val(8) As Boolean
     Dim long_101 As Int32
     Dim word_103 As Int16
     Dim word_104 As Int16
