@@ -408,9 +408,9 @@ Public Class Form1
                 ' 2 protocol ID = 0: 3 protocol ID = 0; 4: len_hi;   5: len_lo;
                 ' 6: unit id = 1;             7: function code = 4
                 ' 8: byte count;  9 to 12: long 101;   13-14: word 103;  15-16: word 104, 17-20: float 105: 21-24: long 107
-                vMap.Mbus_four_Byte_to_Int32(rcvbuf(9), rcvbuf(10), rcvbuf(11), rcvbuf(12), long_101)
                 ' The ElseIf demands 25 bytes (9 header bytes plus 8 registers × 2 = 16 data
                 ' bytes) so that indices up to 24 exist.
+                vMap.Mbus_four_Byte_to_Int32(rcvbuf(9), rcvbuf(10), rcvbuf(11), rcvbuf(12), long_101)
                 TextBox7.Text = long_101.ToString
                 vMap.Mbus_two_Byte_to_Int16(rcvbuf(13), rcvbuf(14), word_103)
                 TextBox5.Text = word_103.ToString
