@@ -70,16 +70,10 @@ Public Class FormJobs
     End Sub
 
     <Fact>
-    Public Sub StartShowsNotConnected()
+    Public Sub StartsNotConnectedAndRetriesUntilConnected()
         Open()
         Assert.Equal("Communication is not ready. PC is trying to connect to controller now ... ", Ctl("TextBox2").Text)
         Assert.Equal(Color.LightPink, Ctl("TextBox2").BackColor)
-        Assert.True(WaitFor(Function() Ctl("TextBox1").Text = "Communication break or Socket error !"))
-    End Sub
-
-    <Fact>
-    Public Sub RetriesUntilConnectedAndShowsReplies()
-        Open()
         Assert.True(WaitFor(Function() Ctl("TextBox1").Text = "Communication break or Socket error !"))
         StartController()
         Assert.True(WaitFor(Function() Ctl("TextBox1").Text = "Wincon connected well"))
