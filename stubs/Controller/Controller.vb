@@ -1,18 +1,16 @@
 ' Stand-in for the Modbus TCP controller (unit 1, port 502) that the form polls and writes. It serves
 ' each client on its own connection: functions 2 and 5 on one table of bits, 4, 6 and 16 on one
 ' table of 16-bit registers. The tables start at zero and change only by writes.
-' Usage: Controller [host [port]], 127.0.0.1 and 502 by default.
+' It listens on 127.0.0.1:502.
 Public Class Controller
     Public Const Size As Integer = 1024
     Public ReadOnly Bits(Size - 1) As Boolean
     Public ReadOnly Registers(Size - 1) As UShort
     Private ReadOnly listener As TcpListener
 
-    Public Shared Sub Main(ByVal args() As String)
-        Dim host As String = If(args.Length > 0, args(0), "127.0.0.1")
-        Dim port As Integer = If(args.Length > 1, Integer.Parse(args(1)), 502)
-        Dim unit As New Controller(host, port)
-        Console.WriteLine("Modbus TCP controller stand-in on " & host & ":" & port)
+    Public Shared Sub Main()
+        Dim unit As New Controller("127.0.0.1", 502)
+        Console.WriteLine("Modbus TCP controller stand-in on 127.0.0.1:502")
         unit.Listen()
     End Sub
 

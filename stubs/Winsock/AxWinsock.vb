@@ -23,11 +23,6 @@ End Namespace
 
 Namespace AxMSWinsockLib
     Public Class DMSWinsockControlEvents_DataArrivalEvent
-        Public bytesTotal As Integer
-
-        Public Sub New(ByVal bytesTotal As Integer)
-            Me.bytesTotal = bytesTotal
-        End Sub
     End Class
 
     ' Mono's AxHost can't host a control, so this one is a plain Control.
@@ -93,11 +88,11 @@ Namespace AxMSWinsockLib
 
         ' One post may find the bytes of several receives, so a later post may find none.
         Private Sub RaiseArrival()
-            Dim total As Integer
+            Dim waiting As Boolean
             SyncLock pending
-                total = CInt(pending.Length)
+                waiting = pending.Length > 0
             End SyncLock
-            If total > 0 Then RaiseEvent DataArrival(Me, New DMSWinsockControlEvents_DataArrivalEvent(total))
+            If waiting Then RaiseEvent DataArrival(Me, New DMSWinsockControlEvents_DataArrivalEvent())
         End Sub
 
         Private Sub SetState(ByVal s As Socket, ByVal value As MSWinsockLib.StateConstants)
